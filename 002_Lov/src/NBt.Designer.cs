@@ -158,7 +158,7 @@ namespace Lov
 
 			set 
 			{ 
-				LikeSearch = false; 
+				LikeSearch = value; 
 			}
 		}
 
@@ -289,6 +289,7 @@ namespace Lov
 							sWhere = " buykid like '%" + vBuyKId.Text.Replace("'", "''") + "%'";
 						}
 					}
+					tRow = LovClass.사용자btype(sString, sTemp, sWhere);
 					break;
 				case ModLov.E_LovList.Common:
 					if (Operators.CompareString(sTemp, "", false) == 0)

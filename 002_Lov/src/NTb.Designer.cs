@@ -273,7 +273,7 @@ namespace Lov
 			{
 				try
 				{
-					Text = Strings.Format(Conversions.ToLong(Text), "N0");
+					Text = Strings.Format(Conversions.ToLong(Text), vFormatMask);
 					this.SelectionStart = Text.Length;
 				}
 				catch (Exception ex)

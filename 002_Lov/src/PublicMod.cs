@@ -3,7 +3,7 @@ using System.Windows.Forms;
 
 namespace Lov
 {
-	static class PublicMod
+	public static class PublicMod
 	{
 		public static string Cs;
 		public static string Cid;
