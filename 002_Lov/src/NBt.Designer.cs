@@ -363,7 +363,7 @@ namespace Lov
 
 				if (nextitem != null)
 				{
-					if (this.GetType().ToString().ToUpper().IndexOf("BUTTON") != -1)
+					if (nextitem is Button)
 					{
 						((Button)nextitem).PerformClick();
 					}
