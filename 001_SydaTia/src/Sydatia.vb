@@ -34,8 +34,7 @@ Public Class SydaTia
     Public FlushTime As DateTime = Now
     Public Property BaseDirectory As String
     Public Property BaseExt As String
-    Private LAstTime As DateTime = Now.AddSeconds(-100)
-    Private LAStData As String = ""
+    Private LastData As String = ""
     Public Sub New(Optional BaseDir As String = "", Optional _BaseExt As String = ".txt")
 
         If BaseDir = "" Then BaseDir = My.Application.Info.DirectoryPath + "\Log"
@@ -68,18 +67,18 @@ Public Class SydaTia
         If setdate <> Now.ToString("yyMMdd") Then
             Me.Flush()
             setdate = Now.ToString("yyMMdd")
-            file = New System.IO.FileInfo(Me.BaseDirectory + "\" + setdate + _BaseExt)
+            file = New System.IO.FileInfo(Me.BaseDirectory + "\" + setdate + Me.BaseExt)
         End If
         Dim date1 As Date = Now
         Dim msg As String = date1.ToString("yy-MM-dd HH:mm:ss") + "." + date1.Millisecond.ToString("000") + DivChar +
-                            TYPE.ToString.PadRight(20) + DivChar + bodymsg
+                            TYPE.PadRight(20) + DivChar + bodymsg
 
         ' Repeats are skipped only when the whole line matches, millisecond timestamp included, so
         ' only a repeat with the same type and body within the same millisecond is dropped.
-        If msg <> LAStData Then
+        If msg <> LastData Then
             CurCount += 1
             buffer.AppendLine(msg)
-            LAStData = msg
+            LastData = msg
             ' The prefix before the body is 43 characters (21 timestamp, a tab, 20 padded type, a
             ' tab), plus CRLF. So a body of 56 characters or more flushes on its own. "ERROR" must
             ' match case exactly.
@@ -99,14 +98,14 @@ Public Class SydaTia
         If setdate <> DataTime.ToString("yyMMdd") Then
             Me.Flush()
             setdate = DataTime.ToString("yyMMdd")
-            file = New System.IO.FileInfo(Me.BaseDirectory + "\" + setdate + _BaseExt)
+            file = New System.IO.FileInfo(Me.BaseDirectory + "\" + setdate + Me.BaseExt)
         End If
         Dim logLine As String = DataTime.ToString("yy-MM-dd HH:mm:ss") + DivChar + Msg
         ' This line has one-second resolution, so a repeat within the same second is skipped.
-        If logLine <> LAStData Then
+        If logLine <> LastData Then
             CurCount += 1
             buffer.AppendLine(logLine)
-            LAStData = logLine
+            LastData = logLine
             If autof OrElse buffer.Length > 100 OrElse CurCount > FlushCount Then Flush()
             RaiseEvent RaiseMsg(DataTime.ToString("yy-MM-dd HH:mm:ss") + "." + DataTime.Millisecond.ToString("000"), ETYPE.NORMAL, Msg)
         End If
