@@ -232,12 +232,9 @@ namespace Lov
 			{
 				v1Result = vUpperCode.Text;
 			}
-			catch (Exception ex)
+			catch (Exception)
 			{
-				ProjectData.SetProjectError(ex);
-				Exception eoe = ex;
 				v1Result = "";
-				ProjectData.ClearProjectError();
 			}
 
 			return v1Result;
@@ -261,26 +258,26 @@ namespace Lov
 			else if (Lov_CodeItem != null)
 				Lov_CodeItem.Focus();
 
-			if (LikeSearch & !(DspItem == null))
+			if (LikeSearch && DspItem != null)
 			{
 				sString = DspItem.Text;
 			}
 
-			String sTemp;
-			String sWhere;
+			string sTemp;
+			string sWhere;
 			sWhere = Lov_Where;
 			sTemp = Lov_order;
 
 			switch (LovType)
 			{
 				case ModLov.E_LovList.사용자btype:
-					if (Operators.CompareString(sTemp, "", false) == 0)
+					if (string.IsNullOrEmpty(sTemp))
 					{
 						sTemp = "jid";
 					}
 					if (vBuyKId != null)
                     {
-						if(Operators.CompareString(sWhere.Trim(), "", false) != 0)
+						if (sWhere.Trim() != "")
 						{
 							sWhere = sWhere + " and buykid like '%" + vBuyKId.Text.Replace("'", "''") + "%'";
 						}
@@ -292,7 +289,7 @@ namespace Lov
 					tRow = LovClass.사용자btype(sString, sTemp, sWhere);
 					break;
 				case ModLov.E_LovList.Common:
-					if (Operators.CompareString(sTemp, "", false) == 0)
+					if (string.IsNullOrEmpty(sTemp))
 					{
 						sTemp = "code";
 					}
@@ -300,7 +297,7 @@ namespace Lov
 					break;
 				
 				case ModLov.E_LovList.def_date:
-					if (Operators.CompareString(sTemp, "", false) == 0)
+					if (string.IsNullOrEmpty(sTemp))
 					{
 						sTemp = "pdate";
 					}
@@ -308,7 +305,7 @@ namespace Lov
 					break;
 				
 				case ModLov.E_LovList.company:
-					if (Operators.CompareString(sTemp, "", false) == 0)
+					if (string.IsNullOrEmpty(sTemp))
 					{
 						sTemp = "cid";
 					}
@@ -316,7 +313,7 @@ namespace Lov
 					break;
 
 				case ModLov.E_LovList.custom:
-					if (Operators.CompareString(sTemp, "", false) == 0)
+					if (string.IsNullOrEmpty(sTemp))
 					{
 						sTemp = "";
 					}
@@ -324,14 +321,14 @@ namespace Lov
 					System.Text.StringBuilder tString = new System.Text.StringBuilder();
 					foreach (var iVar in vParam)
 					{
-						tString.Append(iVar + Strings.Space(1));
+						tString.Append(iVar + " ");
 					}
 					tRow = LovClass.Custom(tString.ToString(), sTemp, sWhere, "");
 					
 					break;
 
 				case ModLov.E_LovList.username:
-					if (Operators.CompareString(sTemp, "", false) == 0)
+					if (string.IsNullOrEmpty(sTemp))
 					{
 						sTemp = "uid";
 					}

@@ -221,8 +221,7 @@ namespace Lov
 
 		private void NTb_KeyDown(Object sender, KeyEventArgs e)
 		{
-			Keys Key = e.KeyCode;
-			switch (Key)
+			switch (e.KeyCode)
 			{
 				case Keys.Tab:
 					TypeCheck();
@@ -242,7 +241,7 @@ namespace Lov
 					{
 						if (Lov_Button.Lov_CodeItem != null)
 						{
-							if (Operators.CompareString(Lov_Button.Lov_CodeItem.Text, "", false) == 0)
+							if (Lov_Button.Lov_CodeItem.Text == "")
 							{
 								LovButton.PerformClick();
 								return;
@@ -276,12 +275,9 @@ namespace Lov
 					Text = Strings.Format(Conversions.ToLong(Text), vFormatMask);
 					this.SelectionStart = Text.Length;
 				}
-				catch (Exception ex)
+				catch (Exception)
 				{
-					ProjectData.SetProjectError(ex);
-					Exception eoe = ex;
 					Text = "0";
-					ProjectData.ClearProjectError();
 				}
 			}
 		}
