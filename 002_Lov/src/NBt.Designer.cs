@@ -20,7 +20,7 @@ namespace Lov
 
 		public NBt()
 		{
-			this.Click += new EventHandler(NLinkLable_Click);
+			this.Click += new EventHandler(NBt_Click);
 
 			//이 호출은 Windows Form 디자이너에 필요합니다.
 			InitializeComponent();
@@ -227,20 +227,20 @@ namespace Lov
 
 		private string Get_UpperText()
 		{
-			string v1Result = "";
+			string upperText = "";
 			try
 			{
-				v1Result = vUpperCode.Text;
+				upperText = vUpperCode.Text;
 			}
 			catch (Exception)
 			{
-				v1Result = "";
+				upperText = "";
 			}
 
-			return v1Result;
+			return upperText;
 		}
 
-		private void NLinkLable_Click(Object sender, EventArgs e)
+		private void NBt_Click(Object sender, EventArgs e)
 		{
 			DataRowView tRow;
 
@@ -249,9 +249,9 @@ namespace Lov
 				Interaction.MsgBox("Lov_Class 가 지정되어있지않습니다\r\n개발자 메일을 송신합니다", MsgBoxStyle.Information, "확인");
 				return;
 			}
-			string sString;
+			string sSearch;
 			tRow = null;
-			sString = "";
+			sSearch = "";
 
 			if (Lov_DspItem != null)
 				Lov_DspItem.Focus();
@@ -260,20 +260,20 @@ namespace Lov
 
 			if (LikeSearch && DspItem != null)
 			{
-				sString = DspItem.Text;
+				sSearch = DspItem.Text;
 			}
 
-			string sTemp;
+			string sOrder;
 			string sWhere;
 			sWhere = Lov_Where;
-			sTemp = Lov_order;
+			sOrder = Lov_order;
 
 			switch (LovType)
 			{
 				case ModLov.E_LovList.사용자btype:
-					if (string.IsNullOrEmpty(sTemp))
+					if (string.IsNullOrEmpty(sOrder))
 					{
-						sTemp = "jid";
+						sOrder = "jid";
 					}
 					if (vBuyKId != null)
                     {
@@ -286,36 +286,36 @@ namespace Lov
 							sWhere = " buykid like '%" + vBuyKId.Text.Replace("'", "''") + "%'";
 						}
 					}
-					tRow = LovClass.사용자btype(sString, sTemp, sWhere);
+					tRow = LovClass.사용자btype(sSearch, sOrder, sWhere);
 					break;
 				case ModLov.E_LovList.Common:
-					if (string.IsNullOrEmpty(sTemp))
+					if (string.IsNullOrEmpty(sOrder))
 					{
-						sTemp = "code";
+						sOrder = "code";
 					}
-					tRow = LovClass.Common(vParam[0], sString, sTemp, sWhere, Get_UpperText());
+					tRow = LovClass.Common(vParam[0], sSearch, sOrder, sWhere, Get_UpperText());
 					break;
 				
 				case ModLov.E_LovList.def_date:
-					if (string.IsNullOrEmpty(sTemp))
+					if (string.IsNullOrEmpty(sOrder))
 					{
-						sTemp = "pdate";
+						sOrder = "pdate";
 					}
-					tRow = LovClass.Def_Date(vParam[0], sString, sTemp, sWhere, Get_UpperText());
+					tRow = LovClass.Def_Date(vParam[0], sSearch, sOrder, sWhere, Get_UpperText());
 					break;
 				
 				case ModLov.E_LovList.company:
-					if (string.IsNullOrEmpty(sTemp))
+					if (string.IsNullOrEmpty(sOrder))
 					{
-						sTemp = "cid";
+						sOrder = "cid";
 					}
-					tRow = LovClass.company(sString, sTemp, sWhere, "");
+					tRow = LovClass.company(sSearch, sOrder, sWhere, "");
 					break;
 
 				case ModLov.E_LovList.custom:
-					if (string.IsNullOrEmpty(sTemp))
+					if (string.IsNullOrEmpty(sOrder))
 					{
-						sTemp = "";
+						sOrder = "";
 					}
 
 					System.Text.StringBuilder tString = new System.Text.StringBuilder();
@@ -323,16 +323,16 @@ namespace Lov
 					{
 						tString.Append(iVar + " ");
 					}
-					tRow = LovClass.Custom(tString.ToString(), sTemp, sWhere, "");
+					tRow = LovClass.Custom(tString.ToString(), sOrder, sWhere, "");
 					
 					break;
 
 				case ModLov.E_LovList.username:
-					if (string.IsNullOrEmpty(sTemp))
+					if (string.IsNullOrEmpty(sOrder))
 					{
-						sTemp = "uid";
+						sOrder = "uid";
 					}
-					tRow = LovClass.UserName(PublicMod.Cid, sString, sTemp, sWhere);
+					tRow = LovClass.UserName(PublicMod.Cid, sSearch, sOrder, sWhere);
 					break;
 			}
 
