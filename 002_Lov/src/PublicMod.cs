@@ -1,6 +1,3 @@
-using Lov;
-using System.Windows.Forms;
-
 namespace Lov
 {
 	public static class PublicMod
